@@ -52,6 +52,37 @@ Public MustInherit Class HostTest
         Return addin
     End Function
 
+    Protected Shared Sub Click(ByVal addin As SolidEdgeFramework.AddIn, ByVal CommandID As Integer)
+        CType(addin.AddInEvents, SolidEdgeFramework.AddInEventsSource).Command(CommandID)
+    End Sub
+
+    Private Shared ReadOnly browserLog As String = SetUpBrowser()
+
+    ''' <summary>
+    ''' Puts a browser on PATH, in place of stubs/explorer.exe, that writes the URL it is given into a file.
+    ''' </summary>
+    Private Shared Function SetUpBrowser() As String
+        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "daldetro-browser")).FullName
+        Dim log As String = IO.Path.Combine(folder, "url")
+        IO.File.WriteAllText(IO.Path.Combine(folder, "explorer.exe"), "#!/bin/sh" & vbLf & "echo ""$1"" > " & log & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(folder, "explorer.exe")).WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", folder & IO.Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        Return log
+    End Function
+
+    ''' <summary>
+    ''' The URL that the browser is started with while the action runs, Nothing when none within five seconds.
+    ''' </summary>
+    Protected Shared Function BrowserGets(ByVal action As Action) As String
+        IO.File.Delete(browserLog)
+        action()
+        For i As Integer = 1 To 100
+            If IO.File.Exists(browserLog) AndAlso IO.File.ReadAllText(browserLog) <> "" Then Return IO.File.ReadAllText(browserLog).Trim()
+            Threading.Thread.Sleep(50)
+        Next
+        Return Nothing
+    End Function
+
     Protected Sub SetConfig(ByVal find As String, ByVal replacement As String)
         IO.File.WriteAllText(ConfigFile, IO.File.ReadAllText(ConfigFile).Replace(find, replacement))
     End Sub
