@@ -47,7 +47,11 @@ Module Program
 
         For i As Integer = 2 To args.Length - 1
             Console.WriteLine("command " & args(i))
+            Dim documents As Integer = app.Documents.Count
             CType(addin.AddInEvents, SolidEdgeFramework.AddInEventsSource).Command(CInt(args(i)))
+            For Each doc As SolidEdgePart.PartDocument In app.Documents.Skip(documents)
+                PrintPart(doc)
+            Next
         Next
 
         Console.WriteLine("Solid Edge closes: disconnecting the add-in")
@@ -57,6 +61,20 @@ Module Program
             ' Marshal.ReleaseComObject takes real COM objects only, which a stand-in can't be.
             Console.WriteLine("OnDisconnection: " & ex.Message)
         End Try
+    End Sub
+
+    Private Sub PrintPart(ByVal doc As SolidEdgePart.PartDocument)
+        Console.WriteLine("new part:")
+        For Each feature As SolidEdgePart.Model In doc.Models
+            Console.WriteLine("  " & feature.Kind & If(feature.Angle = 0, ", distance " & feature.Distance & " m", ", angle " & feature.Angle & " rad"))
+            For Each profile As SolidEdgePart.Profile In feature.Profiles
+                Dim xs As List(Of Double) = profile.Lines2d.SelectMany(Function(l) {l.X1, l.X2}).Concat(profile.Circles2d.SelectMany(Function(c) {c.X - c.Radius, c.X + c.Radius})).ToList()
+                Dim ys As List(Of Double) = profile.Lines2d.SelectMany(Function(l) {l.Y1, l.Y2}).Concat(profile.Circles2d.SelectMany(Function(c) {c.Y - c.Radius, c.Y + c.Radius})).ToList()
+                Console.WriteLine("    profile on base plane " & profile.Plane.Index & ": " & profile.Lines2d.Count & " lines, " &
+                                  profile.Circles2d.Count & " circles (radius " & String.Join(", ", profile.Circles2d.Select(Function(c) c.Radius)) & " m), " &
+                                  "x " & xs.Min() & " to " & xs.Max() & " m, y " & ys.Min() & " to " & ys.Max() & " m")
+            Next
+        Next
     End Sub
 
     Private Sub PrintKey(ByVal key As RegistryKey, ByVal name As String)

@@ -44,10 +44,13 @@ Public MustInherit Class HostTest
     Protected ReadOnly ConfigFile As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(DaldeTroSE).Assembly.Location), "eAssistantXML.xml")
     Private ReadOnly originalConfig As String = IO.File.ReadAllText(ConfigFile)
 
+    Protected App As SolidEdgeFramework.Application
+
     Protected Function Connect(Optional ByVal version As String = "102.00") As SolidEdgeFramework.AddIn
         Dim addin As New SolidEdgeFramework.AddIn()
         Dim daldetro As New DaldeTroSE()
-        daldetro.OnConnection(New SolidEdgeFramework.Application With {.Version = version}, SolidEdgeFramework.SeConnectMode.seConnectAtStartup, addin)
+        App = New SolidEdgeFramework.Application With {.Version = version}
+        daldetro.OnConnection(App, SolidEdgeFramework.SeConnectMode.seConnectAtStartup, addin)
         daldetro.OnConnectToEnvironment(CATID_Part, Nothing, True)
         Return addin
     End Function
@@ -81,6 +84,25 @@ Public MustInherit Class HostTest
             Threading.Thread.Sleep(50)
         Next
         Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Answers a file dialog with the file (typed into its file name box, then Open), a message box with OK.
+    ''' </summary>
+    Protected Shared Function Picking(ByVal file As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim name As ComboBox = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+                   If name Is Nothing Then
+                       f.DialogResult = DialogResult.OK
+                   Else
+                       name.Text = file
+                       f.AcceptButton.PerformClick()
+                   End If
+               End Sub
+    End Function
+
+    Protected Shared Function Sample(ByVal name As String) As String
+        Return IO.Path.Combine(IO.Path.GetDirectoryName(GetType(HostTest).Assembly.Location), "data", name)
     End Function
 
     Protected Sub SetConfig(ByVal find As String, ByVal replacement As String)

@@ -22,6 +22,8 @@ Public Class Commands
             Case 12 To 14
                 ' free calculations
                 OpenURL(GetCallPathFree(CalcKey(CommandID)), False)
+            Case 15 To 21, 31 To 34
+                NewPartCommand(CommandID)
             Case 25
                 Dim form As New FrmUser()
                 If form.ShowDialog() = DialogResult.OK Then
@@ -37,6 +39,76 @@ Public Class Commands
                 MsgBox(My.Application.Info.Title & " " & My.Application.Info.Version.ToString(), MsgBoxStyle.Information, msgboxHeadline)
             Case 29
                 OpenURL(eassistanthelp, False)
+        End Select
+
+    End Sub
+
+    ''' <summary>
+    ''' Commands 15 to 21 and 31 to 34: the calculation picked in a file dialog (19 to 21: the current one)
+    ''' becomes the current calculation when it has the part's type; after the check it is loaded and its
+    ''' part built. Spur gears 1 and 2 come from a gear pair or a planetary gear train, spur gear 3 from a
+    ''' planetary gear train only.
+    ''' </summary>
+    Private Sub NewPartCommand(ByVal CommandID As Integer)
+
+        Dim types() As String = {"GearPair", "PlanetaryGearTrain"}
+        Dim partnr As Short = 0
+        Dim hstype As Short = 0
+        Dim dialog As OpenFileDialog
+        Dim picked As String = ""
+        Dim calctype As String
+
+        Select Case CommandID
+            Case 15
+                types = New String() {"Shaft"}
+            Case 16, 17, 19, 20
+                partnr = (CommandID - 16) Mod 3
+            Case 18, 21
+                types = New String() {"PlanetaryGearTrain"}
+                partnr = 2
+            Case 31 To 34
+                ' 31/32 spline, 33/34 profile shaft; shaft, then hub
+                types = New String() {"HSJoint"}
+                hstype = (CommandID - 29) \ 2
+                partnr = (CommandID - 31) Mod 2
+        End Select
+
+        If CommandID < 19 Or CommandID > 21 Then
+            dialog = New OpenFileDialog()
+            dialog.Filter = "XML (*.xml)|*.xml"
+            If dialog.ShowDialog() <> DialogResult.OK Then Exit Sub
+            For Each calctype In types
+                If picked = "" Then picked = SavedData(IO.File.ReadAllText(dialog.FileName), calctype, hstype)
+            Next
+            If picked = "" Then
+                MsgBox(lang.getText("msg_dataerror"), MsgBoxStyle.OkOnly, msgboxHeadline)
+                Exit Sub
+            End If
+            calcfile = picked
+        ElseIf calcfile = "" Then
+            MsgBox(lang.getText("msg_nocalc"), MsgBoxStyle.OkOnly, msgboxHeadline)
+            Exit Sub
+        End If
+
+        calctype = GetCalcType()
+        If Array.IndexOf(types, calctype) < 0 Then
+            MsgBox(lang.getText("msg_dataerror"), MsgBoxStyle.OkOnly, msgboxHeadline)
+            Exit Sub
+        End If
+
+        fileError = False
+        If Not checksum(IIf(calctype = "GearPair", "Gear", calctype)) Then
+            If Not fileError Then MsgBox(lang.getText("msg_dataerror"), MsgBoxStyle.OkOnly, msgboxHeadline)
+            Exit Sub
+        End If
+
+        Select Case calctype
+            Case "Shaft"
+                NewShaft(m_SEapp, LoadXML(calcfile, calctype))
+            Case "HSJoint"
+                NewJointPart(m_SEapp, LoadXML(calcfile, calctype), partnr)
+            Case Else
+                NewGear(m_SEapp, LoadXML(calcfile, calctype), partnr)
         End Select
 
     End Sub
