@@ -66,7 +66,7 @@ Namespace SolidEdgeFramework
     Public Class Documents
         Inherits List(Of Object)
 
-        Public Function Add(ByVal ProgID As String) As Object
+        Public Overloads Function Add(ByVal ProgID As String) As Object
             Dim doc As New SolidEdgePart.PartDocument()
             MyBase.Add(doc)
             Return doc
