@@ -56,6 +56,7 @@ Public Class Commands
         Dim hstype As Short = 0
         Dim dialog As OpenFileDialog
         Dim picked As String = ""
+        Dim text As String
         Dim calctype As String
 
         Select Case CommandID
@@ -77,8 +78,9 @@ Public Class Commands
             dialog = New OpenFileDialog()
             dialog.Filter = "XML (*.xml)|*.xml"
             If dialog.ShowDialog() <> DialogResult.OK Then Exit Sub
+            text = IO.File.ReadAllText(dialog.FileName)
             For Each calctype In types
-                If picked = "" Then picked = SavedData(IO.File.ReadAllText(dialog.FileName), calctype, hstype)
+                If picked = "" Then picked = SavedData(text, calctype, hstype)
             Next
             If picked = "" Then
                 MsgBox(lang.getText("msg_dataerror"), MsgBoxStyle.OkOnly, msgboxHeadline)
