@@ -41,16 +41,18 @@ Module XML
 
         earegistered = True
 
-        On Error Resume Next
+        On Error GoTo L0
 
         tmpNodes = objINIXML.GetElementsByTagName("calculation")
         AGBtext = tmpNodes.Item(0).Attributes.GetNamedItem(modulname).Value
 
         If DatFileName = "" Then
-            GetCallPathModul = basePath + "AppletProjectManager.html?AGBAkzeptiert=true&userName=" + user + "&password=" + password + "&modulName=" + AGBtext
+            GetCallPathModul = basePath + "AppletProjectManager.html?AGBAkzeptiert=true&userName=" + Uri.EscapeDataString(user) + "&password=" + Uri.EscapeDataString(password) + "&modulName=" + AGBtext
         Else
-            GetCallPathModul = basePath + "AppletProjectManager.html?AGBAkzeptiert=true&userName=" + user + "&password=" + password + "&modulName=" + AGBtext + "&localFile=" + DatFileName
+            GetCallPathModul = basePath + "AppletProjectManager.html?AGBAkzeptiert=true&userName=" + Uri.EscapeDataString(user) + "&password=" + Uri.EscapeDataString(password) + "&modulName=" + AGBtext + "&localFile=" + Uri.EscapeDataString(DatFileName)
         End If
+
+L0:
 
     End Function
 
@@ -99,6 +101,8 @@ Module XML
                 password = langnode.Item(0).Attributes.GetNamedItem("password").Value
 
             End If
+
+            IniXML = True
 
         End If
 
@@ -182,7 +186,7 @@ L0:
 
         LoadXML = Nothing
 
-        On Error Resume Next
+        On Error GoTo L0
 
         Dim document As New XmlDocument()
         Dim calc As XmlNodeList
@@ -204,6 +208,8 @@ L0:
 
             End If
         End If
+
+L0:
 
     End Function
 

@@ -9,6 +9,9 @@ Public Class CommandsTest
         DaldeTro.user = "anna"
         DaldeTro.password = "geheim"
         Assert.Equal("http://localhost/de/AppletProjectManager.html?AGBAkzeptiert=true&userName=anna&password=geheim&modulName=GearPair", BrowserGets(Sub() Click(addin, 3)))
+        DaldeTro.user = "anna b"
+        DaldeTro.password = "ge&heim#1"
+        Assert.Equal("http://localhost/de/AppletProjectManager.html?AGBAkzeptiert=true&userName=anna%20b&password=ge%26heim%231&modulName=GearPair", BrowserGets(Sub() Click(addin, 3)))
     End Sub
 
     <Fact>

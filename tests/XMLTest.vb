@@ -20,5 +20,7 @@ Public Class XMLTest
         Assert.Null(DaldeTro.XML.LoadXML(file, "GearPair"))
         Assert.Equal("10", DaldeTro.XML.LoadXML(file, "Shaft").GetElementsByTagName("Segment")(0).Attributes("length").Value)
         Assert.Null(DaldeTro.XML.LoadXML(file & ".missing", "Shaft"))
+        IO.File.WriteAllText(file, "<Calculation><Segment length=""10""/></Calculation>")
+        Assert.Null(DaldeTro.XML.LoadXML(file, "Shaft"))
     End Sub
 End Class
