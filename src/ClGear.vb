@@ -229,10 +229,9 @@ Friend Class ClGear
         Else
             LNf = 0
         End If
-        ' LFf is nonzero only when d_Ff lies outside the base circle, although the length is
-        ' computed from d_Ffmax.
+        ' The same length for d_Ff.
         If Math.Abs(Me.d_Ff) > Math.Abs(Me.d_b) Then
-            LFf = Math.Sqrt(Math.Pow(Me.d_Ffmax / 2.0#, 2.0#) - Math.Pow(Me.d_b / 2.0#, 2.0#))
+            LFf = Math.Sqrt(Math.Pow(Me.d_Ff / 2.0#, 2.0#) - Math.Pow(Me.d_b / 2.0#, 2.0#))
         Else
             LFf = 0
         End If
@@ -363,9 +362,7 @@ Friend Class ClGear
             For cntr = 0 To myCadData.Count - 1
                 If (myCadData.Item(cntr).ParentNode.Name = "Gear" AndAlso myCadData.Item(cntr).ParentNode.Attributes.GetNamedItem("nr").Value = gearnr) Then
                     myrow = myCadData.Item(cntr)
-                    ' A node with a single attribute is skipped entirely, including its CaseDepth
-                    ' children.
-                    If myrow.Attributes.Count > 1 Then
+                    If myrow.Attributes.Count > 0 Then
                         For counters = 0 To myrow.Attributes.Count - 1
                             Dim attributeName As String = myrow.Attributes.Item(counters).Name
                             If attributeName = "rho_F" Then
@@ -697,10 +694,10 @@ Friend Class ClGear
                     myPointArrayFeet(0) = getAttrValuedbl(myKKStart, "x")
                     myPointArrayFeet(1) = getAttrValuedbl(myKKStart, "y")
                     ' Hauptschneide points are taken from the first node that equals the reference
-                    ' exactly, and from the third node on in any case. For nodes P0 to P4 with P1
-                    ' equal to the reference, the list gets P1 to P4. With no match, it gets P2 to
-                    ' P4.
-                    If (myPointArrayFeet(0) = myFeetReference(0) And myPointArrayFeet(1) = myFeetReference(1)) Or NumFeetPointsArray > 1 Then
+                    ' exactly, and from the third node on in any case. For nodes P0 to P4 with P0
+                    ' or P1 equal to the reference, the list gets P0 or P1 to P4. With no match, it
+                    ' gets P2 to P4.
+                    If (myPointArrayFeet(0) = myFeetReference(0) And myPointArrayFeet(1) = myFeetReference(1)) Or cntr2 > 0 Or NumFeetPointsArray > 1 Then
                         myFeetSPoint = New ClGearPoint
                         myFeetEPoint = New ClGearPoint
                         ReDim Preserve myFlankKoordinatenArrayS(cntr2)
