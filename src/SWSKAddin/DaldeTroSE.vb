@@ -83,34 +83,42 @@ Public Class DaldeTroSE
 		key.SetValue("407", "eAssistant")
 		' Add assembly environment category registry key
 		registryLocation = registryLocation & "\Environment Categories\{26618395-09D6-11d1-BA07-080036230602}"
+		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
 		key.SetValue(vbNullString, "Solid Edge Assembly Environment")
 		' Add Part Environment Category
 		registryLocation = "CLSID\{" & t.GUID.ToString() & "}\Environment Categories\{26618396-09D6-11d1-BA07-080036230602}"
+		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
 		key.SetValue(vbNullString, "Solid Edge Part Environment")
 		' Add Draft Environment category
 		registryLocation = "CLSID\{" & t.GUID.ToString() & "}\Environment Categories\{08244193-B78D-11d2-9216-00C04F79BE98}"
+		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
 		key.SetValue(vbNullString, "Solid Edge Draft Environment")
 		' Add summary info for add-in
 		registryLocation = "CLSID\{" & t.GUID.ToString() & "}" & "\Summary"
+		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
 		key.SetValue(vbNullString, "eAssistant")
         key.SetValue("409", "PlugIn for eAssistant - web based calculation of standard machine elements")
         key.SetValue("407", "PlugIn für eAssistant - webbasierte Berechnung von Maschinenelementen")
 		' addin GUID
 		registryLocation = "CLSID\{" & t.GUID.ToString() & "}" & "\Implemented Categories\{26B1D2D1-2B03-11d2-B589-080036E8B802}"
+		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
 		key.SetValue(vbNullString, "eAssistant")
 		' The CATID must be the same string here, at 87 and in UnregisterFunction, or
 		' unregistration deletes a different key.
 		registryLocation = "Component Categories\{26B1D2D1-2B03-11d2-B589-080036E8B802}"
+		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
 		key.SetValue(vbNullString, "Solid Edge AddIn CATID")
 		registryLocation = "Component Categories\{26B1D2D1-2B03-11d2-B589-080036E8B802}\409"
+		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
 		key.SetValue(vbNullString, "This is the CATID for SolidEdge AddIn")
+		key.Close()
 	End Sub
 
 
