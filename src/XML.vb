@@ -115,7 +115,6 @@ L0:
         Dim rootElem As XmlNode
         Dim langnode As XmlNodeList
         Dim usrnode As XmlElement
-        Dim tmpnode As XmlNode
 
         SetUserData = False
 
@@ -137,7 +136,7 @@ L0:
             usrnode.SetAttribute("username", usr)
             usrnode.SetAttribute("password", pw)
 
-            tmpnode = rootElem.AppendChild(usrnode)
+            rootElem.AppendChild(usrnode)
 
             objINIXML.Save(My.Application.Info.DirectoryPath + "\" + "eAssistantXML.xml")
 
@@ -155,14 +154,12 @@ L0:
 
 
         Dim langnode As XmlNodeList
-        Dim rootElem As XmlNode
         Dim activeLang As XmlElement
 
         SetLanguage = False
 
         On Error GoTo L0
 
-        rootElem = objINIXML.DocumentElement
         langnode = objINIXML.GetElementsByTagName("language")
         activeLang = langnode.Item(0)
         activeLang.SetAttribute("active", langStr)
@@ -271,19 +268,13 @@ L0:
 
     Function getAttrValue(ByRef node As XmlNode, ByRef name As String) As String
 
-        Dim AttrValue As String
-
-        AttrValue = node.Attributes.GetNamedItem(name).Value
-        getAttrValue = AttrValue
+        getAttrValue = node.Attributes.GetNamedItem(name).Value
 
     End Function
 
     Function getAttrValuedbl(ByRef node As XmlNode, ByRef name As String) As Double
 
-        Dim AttrValue As String
-
-        AttrValue = node.Attributes.GetNamedItem(name).Value
-        getAttrValuedbl = Val(testdezimal(AttrValue))
+        getAttrValuedbl = Val(testdezimal(node.Attributes.GetNamedItem(name).Value))
 
     End Function
 
