@@ -20,15 +20,15 @@ Module XML
 
         GetCallPathModul = Nothing
         Dim tmpNodes As XmlNodeList
-        Dim AGBtext As String
-        Dim msgboxhead As String
+        Dim modul As String
+        Dim msgboxtext As String
 
         'überprüfung, ob schon mal registriert wurde
 
         If user = "" Or password = "" Then
 
-            msgboxhead = lang.getText("msg_data_eassistant1") + vbNewLine + lang.getText("msg_data_eassistant2") + vbNewLine + lang.getText("msg_data_eassistant3")
-            If MsgBox(msgboxhead, MsgBoxStyle.YesNo + MsgBoxStyle.Question, lang.getText("msg_test_eassistant")) = MsgBoxResult.Yes Then
+            msgboxtext = lang.getText("msg_data_eassistant1") + vbNewLine + lang.getText("msg_data_eassistant2") + vbNewLine + lang.getText("msg_data_eassistant3")
+            If MsgBox(msgboxtext, MsgBoxStyle.YesNo + MsgBoxStyle.Question, lang.getText("msg_test_eassistant")) = MsgBoxResult.Yes Then
                 earegistered = True
                 OpenURL(register, False)
                 earegistered = False
@@ -44,12 +44,12 @@ Module XML
         On Error GoTo L0
 
         tmpNodes = objINIXML.GetElementsByTagName("calculation")
-        AGBtext = tmpNodes.Item(0).Attributes.GetNamedItem(modulname).Value
+        modul = tmpNodes.Item(0).Attributes.GetNamedItem(modulname).Value
 
         If DatFileName = "" Then
-            GetCallPathModul = basePath + "AppletProjectManager.html?AGBAkzeptiert=true&userName=" + Uri.EscapeDataString(user) + "&password=" + Uri.EscapeDataString(password) + "&modulName=" + AGBtext
+            GetCallPathModul = basePath + "AppletProjectManager.html?AGBAkzeptiert=true&userName=" + Uri.EscapeDataString(user) + "&password=" + Uri.EscapeDataString(password) + "&modulName=" + modul
         Else
-            GetCallPathModul = basePath + "AppletProjectManager.html?AGBAkzeptiert=true&userName=" + Uri.EscapeDataString(user) + "&password=" + Uri.EscapeDataString(password) + "&modulName=" + AGBtext + "&localFile=" + Uri.EscapeDataString(DatFileName)
+            GetCallPathModul = basePath + "AppletProjectManager.html?AGBAkzeptiert=true&userName=" + Uri.EscapeDataString(user) + "&password=" + Uri.EscapeDataString(password) + "&modulName=" + modul + "&localFile=" + Uri.EscapeDataString(DatFileName)
         End If
 
 L0:
@@ -154,16 +154,16 @@ L0:
 
 
         Dim langnode As XmlNodeList
-        Dim activeLang As XmlElement
+        Dim langElem As XmlElement
 
         SetLanguage = False
 
         On Error GoTo L0
 
         langnode = objINIXML.GetElementsByTagName("language")
-        activeLang = langnode.Item(0)
-        activeLang.SetAttribute("active", langStr)
-        langtype = activeLang.Attributes.GetNamedItem(langStr).Value
+        langElem = langnode.Item(0)
+        langElem.SetAttribute("active", langStr)
+        langtype = langElem.Attributes.GetNamedItem(langStr).Value
 
         languagePath = langtype
         If Right(languagePath, 1) <> "/" Then languagePath = languagePath + "/"
