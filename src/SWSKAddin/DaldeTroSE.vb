@@ -108,8 +108,8 @@ Public Class DaldeTroSE
 		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
 		key.SetValue(vbNullString, "eAssistant")
-		' The CATID must be the same string here, at 87 and in UnregisterFunction, or
-		' unregistration deletes a different key.
+		' The CATID must be the same string here, in the Implemented Categories key above and in
+		' UnregisterFunction, or unregistration deletes a different key.
 		registryLocation = "Component Categories\{26B1D2D1-2B03-11d2-B589-080036E8B802}"
 		key.Close()
 		key = Registry.ClassesRoot.CreateSubKey(registryLocation)
@@ -174,13 +174,11 @@ Public Class DaldeTroSE
 		' CType throws if the host object is not a SolidEdgeFramework.Application.
 		m_Commands.m_SEapp = CType(Application, SolidEdgeFramework.Application)
 
-		Dim zahl As Integer
         Dim sversion As String
         ' Application is declared as Object, so .version is late-bound and needs Option Strict
         ' Off; CStr converts whatever the host returns to text.
         sversion = CStr(Application.version)
-        zahl = sversion.IndexOf(".")
-        sversion = sversion.Substring(0, zahl)
+        sversion = sversion.Substring(0, sversion.IndexOf("."))
         SEversion = Integer.Parse(sversion)
 
         ' Only a major version above SErelease is refused; 102 itself passes. Clearing m_Commands
