@@ -806,8 +806,7 @@ Friend Class ClGear
     ''' </summary>
     Private Sub createFeetSpline(ByRef feetpoints1() As ClGearPoint, ByRef feetpoints2() As ClGearPoint)
         Dim cntr, point As Object
-        ' This local shadows the field z and counts the points kept so far.
-        Dim z As Short
+        Dim pointCount As Short
         Dim lastXfu As Object = Nothing
         Dim lastYfu As Double
         Dim FUpoint(1) As Double
@@ -816,10 +815,10 @@ Friend Class ClGear
         '               searching for end point feet
         '----------------------------------------------------------------------------------------------
         cntr = UBound(feetpoints1)
-        z = 0
+        pointCount = 0
         Dim lastPointFound As Boolean = False
         For Each point In feetpoints1
-            If z > 0 Then
+            If pointCount > 0 Then
                 ' A point is dropped when it lies closer than accuracy to the last point kept,
                 ' which removes the repeated points at section joins. The first point visited is
                 ' always kept, so the Nothing start value is never used in the arithmetic.
@@ -836,10 +835,10 @@ Friend Class ClGear
                 lastXfu = feetpoints1(cntr).x
                 lastYfu = feetpoints1(cntr).y
                 lastPointFound = False
-                ReDim Preserve Me.feetpoints(z)
-                Me.feetpoints(z) = feetpoints1(cntr)
-                Me.FUarray = Me.feetpoints(z)
-                z = z + 1
+                ReDim Preserve Me.feetpoints(pointCount)
+                Me.feetpoints(pointCount) = feetpoints1(cntr)
+                Me.FUarray = Me.feetpoints(pointCount)
+                pointCount = pointCount + 1
             Else
                 lastPointFound = False
             End If
@@ -847,18 +846,18 @@ Friend Class ClGear
         Next point
         cntr = 1
         lastPointFound = False
-        ' The mirrored half starts at z - 2, so the last kept point is not repeated and forms the
-        ' turning point. With kept points A, B, C, the list becomes A, B, C, B mirrored, A
-        ' mirrored.
-        For cntr = (z - 2) To 0 Step -1
+        ' The mirrored half starts at pointCount - 2, so the last kept point is not repeated and
+        ' forms the turning point. With kept points A, B, C, the list becomes A, B, C, B mirrored,
+        ' A mirrored.
+        For cntr = (pointCount - 2) To 0 Step -1
             FUpoint(0) = (-1) * Me.feetpoints(cntr).x
             FUpoint(1) = Me.feetpoints(cntr).y
             Dim newPoint As ClGearPoint = New ClGearPoint
             newPoint.PointK = CopyArray(FUpoint)
-            ReDim Preserve Me.feetpoints(z)
-            Me.feetpoints(z) = newPoint
-            Me.FUarray = Me.feetpoints(z)
-            z = z + 1
+            ReDim Preserve Me.feetpoints(pointCount)
+            Me.feetpoints(pointCount) = newPoint
+            Me.FUarray = Me.feetpoints(pointCount)
+            pointCount = pointCount + 1
         Next cntr
 
 
